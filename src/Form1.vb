@@ -184,7 +184,7 @@ Public Class Form1
         udpClient.EnableBroadcast = True
 
         '送信先のアドレス
-        Dim sendText As String = IPAddress.Broadcast.ToString()
+        Dim sendText As String = If(Environment.GetEnvironmentVariable("RENRAKUN_BROADCAST_ADDRESS"), IPAddress.Broadcast.ToString())
 
         '非同期的なデータ送信を開始
         udpClient.BeginSend(sendBytes, sendBytes.Length, sendText, port, New AsyncCallback( _
@@ -220,7 +220,7 @@ Public Class Form1
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub AccessBrowser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AccessBrowser.Click
+    Private Sub AccessBrowser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AccessBrowser.Click, ListView1.DoubleClick
         Dim Address As String
         Dim lvItem As ListViewItem
 
