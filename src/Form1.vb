@@ -53,9 +53,9 @@ Public Class Form1
             '非同期受信を終了する
             recv = udpClient.EndReceive(ar, localEP)
         Catch ex As SocketException
-            ' Returns without calling BeginReceive again, so no further replies are received on
-            ' this client. rcv_Start will not rebind while flag is True.
+            ' rcv_Start will not rebind while flag is True, so the receive is started again here.
             Console.WriteLine("受信エラー({0}/{1})", ex.Message, ex.ErrorCode)
+            udpClient.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), udpClient)
             Return
         Catch ex As ObjectDisposedException
             '既に閉じられていた場合は、これ以上は処理しない

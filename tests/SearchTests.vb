@@ -41,6 +41,25 @@ Public Class SearchTests
     End Sub
 
     <Fact>
+    Public Sub Search_AfterAReceiveError_StillListsTheUnits()
+        Using session As New FormSession(UnitStub.UnitStub.Reply("127.0.0.2", "00-1A-2B-3C-4D-5E", "A"))
+            session.Search()
+            ' A network reset fails the pending receive: a datagram to a closed port draws a
+            ' port-unreachable answer, which Linux reports on a connected socket. The socket is then
+            ' pointed back at the units' address.
+            Dim client As Socket = DirectCast(GetType(renrakun_search.Form1).GetField("udpClient", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(session.Form), UdpClient).Client
+            Using probe As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+                client.Connect(probe.Client.LocalEndPoint)
+            End Using
+            client.Send({0})
+            session.Pump(500)
+            client.Connect(IPAddress.Loopback, 30719)
+            session.Search()
+            Assert.Equal({"127.0.0.2 00-1A-2B-3C-4D-5E A"}, Rows(session.List))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Search_WithPortHeldByAnotherProgram_AsksToCloseIt()
         Using other As New UdpClient(), session As New FormSession()
             ' Mono sets SO_REUSEADDR on every socket, which would let both bind: hold the port as a
