@@ -252,6 +252,10 @@ Public Class Form1
             Exit Sub
         End If
 
+        ' A client left from a failed bind is unbound; it is released before the new one binds.
+        If udpClient IsNot Nothing Then udpClient.Close()
+        udpClient = Nothing
+
         '受信するためのIPEndPointクラスのインスタンスを作成
         Dim localPort As Integer = 30721
         Dim localEP As New IPEndPoint(System.Net.IPAddress.Any, localPort)
