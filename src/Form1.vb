@@ -310,6 +310,7 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show("インストールされているブラウザを選択してください", "選択されたブラウザが見つかりません")
         End Try
+        cmdProcess.Dispose()
 
 
     End Sub
@@ -342,6 +343,7 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show("インストールされているブラウザを選択してください", "選択されたブラウザが見つかりません")
         End Try
+        cmdProcess.Dispose()
     End Sub
     Private Sub GoogleChromeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoogleChromeToolStripMenuItem.Click
         Dim address As String
@@ -372,6 +374,7 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show("インストールされているブラウザを選択してください", "選択されたブラウザが見つかりません")
         End Try
+        cmdProcess.Dispose()
     End Sub
     Private Sub OperaToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OperaToolStripMenuItem.Click
         Dim address As String
@@ -401,6 +404,7 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show("インストールされているブラウザを選択してください", "選択されたブラウザが見つかりません")
         End Try
+        cmdProcess.Dispose()
     End Sub
 #End Region
 
