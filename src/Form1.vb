@@ -16,7 +16,7 @@ Public Class Form1
     ''' <summary>
     ''' Set only after BeginReceive has started, so each later search reuses the bound client.
     ''' </summary>
-    Dim flag As Boolean = False
+    Dim receiveStarted As Boolean = False
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'リストビュー内の項目が０なら0件ですの表示。
@@ -53,7 +53,8 @@ Public Class Form1
             '非同期受信を終了する
             recv = udpClient.EndReceive(ar, localEP)
         Catch ex As SocketException
-            ' rcv_Start will not rebind while flag is True, so the receive is started again here.
+            ' rcv_Start will not rebind while receiveStarted is True, so the receive is started again
+            ' here.
             Console.WriteLine("受信エラー({0}/{1})", ex.Message, ex.ErrorCode)
             udpClient.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), udpClient)
             Return
@@ -246,7 +247,7 @@ Public Class Form1
     ''' <remarks></remarks>
     Private Sub rcv_Start()
         '二重起動における通信の多重起動を防ぐ
-        If udpClient IsNot Nothing And flag = True Then
+        If udpClient IsNot Nothing And receiveStarted = True Then
             ' Binding port 30721 a second time would fail, so later searches keep the running
             ' receive.
             Exit Sub
@@ -273,7 +274,7 @@ Public Class Form1
         '非同期的なデータ受信を開始
         udpClient.BeginReceive(New AsyncCallback( _
     AddressOf ReceiveCallback), udpClient)
-        flag = True
+        receiveStarted = True
     End Sub
 #End Region
 
