@@ -42,16 +42,16 @@ Public Class Form1
         Dim mac As String 'mac
         Dim unitName As String 'ネーム
         Dim recv As Byte() 'recv
-        Dim localEP As IPEndPoint
+        Dim remoteEP As IPEndPoint
 
         '受信したデータと送信者の情報をやり取りするオブジェクト
         Dim udpClient As UdpClient = DirectCast(ar.AsyncState, UdpClient)
 
-        localEP = Nothing
+        remoteEP = Nothing
 
         Try
             '非同期受信を終了する
-            recv = udpClient.EndReceive(ar, localEP)
+            recv = udpClient.EndReceive(ar, remoteEP)
         Catch ex As SocketException
             ' rcv_Start will not rebind while receiveStarted is True, so the receive is started again
             ' here.
