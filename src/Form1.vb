@@ -185,10 +185,10 @@ Public Class Form1
         udpClient.EnableBroadcast = True
 
         '送信先のアドレス
-        Dim sendText As String = If(Environment.GetEnvironmentVariable("RENRAKUN_BROADCAST_ADDRESS"), IPAddress.Broadcast.ToString())
+        Dim sendAddress As String = If(Environment.GetEnvironmentVariable("RENRAKUN_BROADCAST_ADDRESS"), IPAddress.Broadcast.ToString())
 
         '非同期的なデータ送信を開始
-        udpClient.BeginSend(sendBytes, sendBytes.Length, sendText, port, New AsyncCallback( _
+        udpClient.BeginSend(sendBytes, sendBytes.Length, sendAddress, port, New AsyncCallback( _
             AddressOf SendCallback), udpClient)
 #End Region
 
