@@ -34,7 +34,7 @@ Partial Class Form1
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.ファイルToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.指定のブラウザで接続ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.InternetExplolerToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.InternetExplorerToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FirefoxToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.GoogleChromeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OperaToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -127,16 +127,16 @@ Partial Class Form1
         '
         '指定のブラウザで接続ToolStripMenuItem
         '
-        Me.指定のブラウザで接続ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.InternetExplolerToolStripMenuItem, Me.FirefoxToolStripMenuItem, Me.GoogleChromeToolStripMenuItem, Me.OperaToolStripMenuItem})
+        Me.指定のブラウザで接続ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.InternetExplorerToolStripMenuItem, Me.FirefoxToolStripMenuItem, Me.GoogleChromeToolStripMenuItem, Me.OperaToolStripMenuItem})
         Me.指定のブラウザで接続ToolStripMenuItem.Name = "指定のブラウザで接続ToolStripMenuItem"
         Me.指定のブラウザで接続ToolStripMenuItem.Size = New System.Drawing.Size(174, 22)
         Me.指定のブラウザで接続ToolStripMenuItem.Text = "指定のブラウザで接続"
         '
-        'InternetExplolerToolStripMenuItem
+        'InternetExplorerToolStripMenuItem
         '
-        Me.InternetExplolerToolStripMenuItem.Name = "InternetExplolerToolStripMenuItem"
-        Me.InternetExplolerToolStripMenuItem.Size = New System.Drawing.Size(155, 22)
-        Me.InternetExplolerToolStripMenuItem.Text = "Internet Explorer"
+        Me.InternetExplorerToolStripMenuItem.Name = "InternetExplorerToolStripMenuItem"
+        Me.InternetExplorerToolStripMenuItem.Size = New System.Drawing.Size(155, 22)
+        Me.InternetExplorerToolStripMenuItem.Text = "Internet Explorer"
         '
         'FirefoxToolStripMenuItem
         '
@@ -205,7 +205,7 @@ Partial Class Form1
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents ファイルToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 指定のブラウザで接続ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents InternetExplolerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InternetExplorerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FirefoxToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GoogleChromeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OperaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

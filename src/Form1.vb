@@ -280,7 +280,7 @@ Public Class Form1
 
 #Region "*******それぞれのブラウザを起動させる*******"
 
-    Private Sub InternetExplolerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InternetExplolerToolStripMenuItem.Click
+    Private Sub InternetExplorerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InternetExplorerToolStripMenuItem.Click
         Dim address As String
         Dim cmdProcess As Process
         Dim lvItem As ListViewItem
